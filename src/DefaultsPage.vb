@@ -315,12 +315,10 @@ errorHandler:
             ElseIf field.Type = QCTestField.QCFieldType.UserList Then
                 field.Value = value
                 If field.Users Is Nothing Or field.Users.Count <> 0 Then
-                    Dim combo As ComboBox = field.Editor
-                    ' A selected index is mapped into field.Users to store the login name instead
-                    ' of the shown full name. Text typed without a selection stays as typed.
-                    Dim idx As Integer = combo.SelectedIndex
-                    If (idx > -1) And (idx < field.Users.Count) Then
-                        Dim user As QCUser = field.Users(idx)
+                    ' The chosen full name is looked up in field.Users to store the login name
+                    ' instead. Typed text that is no user's full name stays as typed.
+                    Dim user As QCUser = field.Users.Find(Function(u) u.FullName = value)
+                    If user IsNot Nothing Then
                         field.Value = user.UserName
                     End If
                 End If

@@ -75,7 +75,7 @@ L0:
       disconnect()
       ' The message is updated before each step so the error box names the step that failed.
       message = "Failed to create TDConnection"
-      If m_ctxt.tdc Is Nothing Then m_ctxt.tdc = CType(Activator.CreateInstance(System.Runtime.InteropServices.Marshal.GetTypeFromCLSID(New Guid("C5CBD7B2-490C-45F5-8C40-B8C3D108E6D7"))), TDAPIOLELib.TDConnection)
+      If m_ctxt.tdc Is Nothing Then m_ctxt.tdc = New TDAPIOLELib.TDConnection()
       If m_ctxt.tdc Is Nothing Then GoTo L1
 
       message = "Failed to connect to the specified Hostname/Port. " & serverURL
@@ -234,6 +234,10 @@ L0:
 
    Public Sub OnCancel() Implements WizardPage.OnCancel
    End Sub
+
+   Public Function validateData() As Boolean Implements WizardPage.validateData
+      Return True
+   End Function
 
    Private Sub domainCB_SelectedIndexChanged(sender As Object, e As EventArgs) Handles domainCB.SelectedIndexChanged
       populateProjects(CType(domainCB.SelectedItem, String))

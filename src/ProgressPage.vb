@@ -343,6 +343,10 @@ formatErr:
         Me.task.CancelAsync()
     End Sub
 
+    Public Function validateData() As Boolean Implements WizardPage.validateData
+        Return True
+    End Function
+
     ''' <summary>
     ''' Runs on a worker thread. All UI output goes through reportLog and bumpProgess, which hand
     ''' data to ProgressChanged on the UI thread.

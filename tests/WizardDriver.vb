@@ -29,6 +29,7 @@ Partial Public Class WizardTests
             wizard.Close()
         End If
         closer.Dispose()
+        If Directory.Exists(plan) Then Directory.Delete(plan, True)
         For Each pair In saved
             Environment.SetEnvironmentVariable(pair.Key, pair.Value)
         Next

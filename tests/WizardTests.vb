@@ -188,6 +188,18 @@ Partial Public Class WizardTests
         Assert.Equal("iOS", TestPlan(Path.Combine("QA", "Mobile"))...<Test>.First().@TS_USER_01)
     End Sub
 
+    <Fact>
+    Public Sub CloseIsRefusedWhileResourceSelectorRuns()
+        Start()
+        Authenticate()
+        wizard.nextButton.PerformClick()
+        wizard.Close()
+        Assert.Equal("QuickLinkTool: The RIT portion of the tool is still running. The Close operation is not permitted.", shown.Single())
+        Assert.False(wizard.IsDisposed)
+        WaitUntil(Function() wizard.closeButton.Enabled)
+        Assert.IsType(Of DefaultsPage)(Page)
+    End Sub
+
     <Theory>
     <InlineData("<Project><Folders><Folder name='R'><Asset name='A' id='1'/></Folder></Folders></Project>", "ERROR: No project path was returned from RIT.")>
     <InlineData("<Project path='p'><Folders/></Project>", "ERROR: RIT passed back data with no folders.")>

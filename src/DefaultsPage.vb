@@ -10,6 +10,10 @@ Imports TDAPIOLELib
 Public Class DefaultsPage
     Implements WizardPage
     Private m_userList As List(Of QCUser) = Nothing
+    ''' <summary>
+    ''' The domain and project whose fields and users are loaded.
+    ''' </summary>
+    Private m_project As String = Nothing
     Private m_ctxt As WizardContext
     ''' <summary>
     ''' Required fields with these names, compared upper-cased, get no row on this page.
@@ -24,7 +28,10 @@ Public Class DefaultsPage
     End Sub
 
     Private Sub createDefaultFieldComponents()
-        ' Clear out current contents if any
+        ' Clear out current contents if any, disposing the old rows (their tooltips go with the labels)
+        For Each old As Control In Me.mainPanel.Controls.Cast(Of Control)().ToArray()
+            old.Dispose()
+        Next
         Me.mainPanel.Controls.Clear()
 
         ' Values and editors from an earlier visit are dropped, because each field gets a new
@@ -34,7 +41,13 @@ Public Class DefaultsPage
             field.Editor = Nothing
         Next
 
-        ' The field list is read from the project only once. Later visits reuse it.
+        ' The field list is read once for each project, and later visits to the same project reuse
+        ' it. Another project's fields and users are dropped first.
+        If m_project <> m_ctxt.tdc.DomainName & "/" & m_ctxt.tdc.ProjectName Then
+            m_project = m_ctxt.tdc.DomainName & "/" & m_ctxt.tdc.ProjectName
+            m_ctxt.defaultFields.Clear()
+            m_userList = Nothing
+        End If
         If m_ctxt.defaultFields Is Nothing Or m_ctxt.defaultFields.Count = 0 Then
             If Not createDefaultFieldObjects() Then
                 ' With no required fields the panel stays empty.
@@ -71,6 +84,7 @@ Public Class DefaultsPage
 
         tt = New ToolTip()
         tt.SetToolTip(lbl, field.Label)
+        AddHandler lbl.Disposed, Sub() tt.Dispose()
 
         '   set value/type component
         Dim value As Control = Nothing
@@ -365,10 +379,15 @@ errorHandler:
         On Error GoTo errorHandler
         Cursor.Current = Cursors.WaitCursor
         createDefaultFieldComponents()
+        Cursor.Current = Cursors.Default
+        Exit Sub
 
 errorHandler:
-        ' Reached both after a normal run and after an error, so the wait cursor is always reset.
+        ' The error is shown and the fields read so far are dropped, so no field is left without an
+        ' editor and the next forward step reads the list again.
         Cursor.Current = Cursors.Default
+        MsgBox("Failed while retrieving the required test fields from Quality Center." & vbCrLf & Err.Number & " " & Err.Description, MsgBoxStyle.OkOnly, "Data error")
+        m_ctxt.defaultFields.Clear()
     End Sub
 
     Public Sub OnCancel() Implements WizardPage.OnCancel

@@ -356,16 +356,18 @@ formatErr:
         Dim root As SubjectNode
         Dim msg As String = "ERROR: Failed to parse the data returned from RIT."
 
+        ' Each failure below has been logged. It is raised with msg, so RunWorkerCompleted reports
+        ' an error instead of completion.
         'Obtain test data from RIT
-        If Not Me.parseXML(m_ctxt.resultPath) Then Return
+        If Not Me.parseXML(m_ctxt.resultPath) Then Throw New ApplicationException(msg)
 
         msg = "ERROR: Failed to access the root Quality Center tree node."
         treeMgr = CType(Me.m_ctxt.tdc.TreeManager, TreeManager)
         root = getRootFolder(treeMgr)
-        If root Is Nothing Then Return
+        If root Is Nothing Then Throw New ApplicationException(msg)
 
         If Not deriveRootFolderName(root, m_ctxt.rootFolder) _
-        Then Return
+        Then Throw New ApplicationException(msg)
 
         If Me.task.CancellationPending Then
             ' Setting e.Cancel is what makes RunWorkerCompleted report Cancelled.
@@ -373,7 +375,8 @@ formatErr:
             Return
         End If
 
-        createFolder(root, m_ctxt.rootFolder, e)
+        msg = "ERROR: Failed to create the folder tree in Quality Center."
+        If Not createFolder(root, m_ctxt.rootFolder, e) AndAlso Not e.Cancel Then Throw New ApplicationException(msg)
 
     End Sub
 
@@ -539,7 +542,7 @@ createFolderErr:
     Private Function getRootFolder(ByVal treeMgr As TreeManager) As SubjectNode
         Dim rootName As String = CType(treeMgr(0)(1), String)
 
-        If rootName Is Nothing Or rootName.Length = 0 Then
+        If rootName Is Nothing OrElse rootName.Length = 0 Then
             reportLog("ERROR: Could not retrieve root node of Quality Center Test Plan project tree")
             Return Nothing
         End If

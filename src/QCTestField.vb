@@ -170,7 +170,7 @@ Public Class QCTestField
     Public Sub printMe()
         Dim tmp As String = "["
         Dim foo As QCUser
-        If aValues IsNot Nothing AndAlso aType = QCFieldType.UserList Then
+        If aUsers IsNot Nothing AndAlso aType = QCFieldType.UserList Then
             For Each foo In aUsers
                 tmp = tmp & foo.FullName & vbTab
             Next

@@ -225,8 +225,8 @@ Public Class QuickLinkWizard
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub loginNext()
-        ' Any error goes straight to ResetCursor, so the wait cursor is always restored.
-        On Error GoTo ResetCursor
+        ' Any error is shown and goes back to the login page, and the wait cursor is always restored.
+        On Error GoTo ErrorHandler
 
         Cursor.Current = Cursors.WaitCursor
 
@@ -237,7 +237,7 @@ Public Class QuickLinkWizard
         '
         closeButton.Enabled = False
         ' These stay disabled while the worker runs. switchPage sets them again when the worker
-        ' completes with a code it handles.
+        ' completes, or here when the connection fails.
         nextButton.Enabled = False
 
         ' We dont want to tie the runtime of RIT to that of a temporarily
@@ -249,10 +249,19 @@ Public Class QuickLinkWizard
             If BackgroundWorker1.IsBusy <> True Then
                 BackgroundWorker1.RunWorkerAsync()
             End If
+        Else
+            switchPage(LOGIN_PAGE, False)
         End If
 
 ResetCursor:
         Cursor.Current = Cursors.Default
+        Exit Sub
+
+ErrorHandler:
+        MsgBox("Failed starting ResourceSelector." & vbCrLf & Err.Number & " " & Err.Description, _
+            MsgBoxStyle.OkOnly, "Data error")
+        switchPage(LOGIN_PAGE, False)
+        Resume ResetCursor
     End Sub
 
     ''' <summary>
@@ -390,6 +399,9 @@ ResetCursor:
         Dim rsexe As String = getResourceSelector()
 
         msg = "Failed getting temp file from Windows OS."
+        ' An earlier run's export folder and result file are deleted before a new run replaces them.
+        cleanup()
+        m_ctxt.tempFolder = Nothing
         ' GetTempFileName creates an empty file. ResourceSelector writes its result there,
         ' findTempFolderFromText reads it, and cleanup deletes it.
         m_ctxt.resultPath = Path.GetTempFileName
@@ -404,6 +416,7 @@ ResetCursor:
         ' RunWorkerCompleted.
         proc.WaitForExit()
         m_exitCode = proc.ExitCode
+        proc.Dispose()
         Return
 
 ErrorHandler:
@@ -420,8 +433,8 @@ ErrorHandler:
     ByVal sender As System.Object, _
     ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) _
     Handles BackgroundWorker1.RunWorkerCompleted
-        ' Only RETVAL_OK, RETVAL_CANCELLED and RETVAL_BACK_PRESSED switch pages or close. Any
-        ' other code leaves the current page shown.
+        ' RETVAL_OK moves on and RETVAL_CANCELLED closes. Any other code goes back to the login
+        ' page, so Next and Close are enabled again.
         Select Case m_exitCode
             Case RETVAL_OK
                 switchPage(DEFAULTS_PAGE, True)
@@ -432,6 +445,7 @@ ErrorHandler:
             Case RETVAL_INVALID_PATH
                 MsgBox("An invalid path parameter was passed to ResourceSelector.exe.", MsgBoxStyle.OkOnly, _
                 "ResourceSelector error")
+                switchPage(LOGIN_PAGE, False)
             Case RETVAL_BACK_PRESSED
                 switchPage(LOGIN_PAGE, False)
             Case Else
@@ -440,6 +454,7 @@ ErrorHandler:
                     MsgBox("An unexpected return code was received from ResourceSelector.exe: " & m_exitCode, MsgBoxStyle.OkOnly, _
                         "ResourceSelector error")
                 End If
+                switchPage(LOGIN_PAGE, False)
         End Select
         ' The reset keeps a stale code from affecting a later run or a later FormClosing check.
         m_exitCode = RETVAL_UNDEFINED

@@ -63,14 +63,23 @@ Partial Public Class WizardTests
         Assert.Empty(shown)
     End Sub
 
-    <Fact>
-    Public Sub MissingAssociationReturnsToTheLoginPage()
-        SetEnvironment("SHELL32_ASSOC_GHP", Nothing)
+    <Theory>
+    <InlineData(Nothing, "Data error: Failed retrieving ResourceSelector.exe")>
+    <InlineData("exit 7", "ResourceSelector error: An unexpected return code was received from ResourceSelector.exe: 7")>
+    Public Sub ResourceSelectorFailureReturnsToTheLoginPage(selector As String, message As String)
+        Dim program As String = Nothing
+        If selector IsNot Nothing Then
+            program = Path.Combine(plan, "RIT", "Runner.exe")
+            Directory.CreateDirectory(Path.GetDirectoryName(program))
+            File.WriteAllText(Path.Combine(plan, "RIT", "ResourceSelector.exe"), "#!/bin/sh" & vbLf & selector & vbLf)
+            Process.Start("chmod", "+x " & Path.Combine(plan, "RIT", "ResourceSelector.exe")).WaitForExit()
+        End If
+        SetEnvironment("SHELL32_ASSOC_GHP", program)
         OpenProject("DEFAULT", "Payments")
         WaitUntil(Function() shown.Count > 0)
-        Assert.StartsWith("Data error: Failed retrieving ResourceSelector.exe", shown.Single())
+        Assert.StartsWith(message, shown.Single())
         Assert.IsType(Of LoginPage)(Page)
-        Assert.True(wizard.nextButton.Enabled)
+        Assert.True(wizard.nextButton.Enabled AndAlso wizard.closeButton.Enabled)
     End Sub
 
     <Fact>
@@ -83,6 +92,17 @@ Partial Public Class WizardTests
         Assert.Equal({"Modules", "Modules->Accounts", "Modules->Accounts->Transfers", "Modules->Accounts->Statements", "Modules->Cards"},
                      CType(Editor("Module"), ComboBox).Items.Cast(Of String))
         Assert.Equal({"Design", "Ready", "Repair"}, CType(Editor("Status"), ComboBox).Items.Cast(Of String))
+    End Sub
+
+    <Fact>
+    Public Sub FieldsThatCannotBeReadAreReportedAndDropped()
+        Start()
+        Authenticate()
+        wizard.nextButton.PerformClick()
+        Context.tdc.Disconnect()
+        WaitUntil(Function() shown.Count > 0)
+        Assert.StartsWith("Data error: Failed while retrieving the required test fields", shown.First())
+        Assert.Empty(Context.defaultFields)
     End Sub
 
     <Fact>
@@ -158,6 +178,10 @@ Partial Public Class WizardTests
         Assert.Equal("Core", Editor("Component").Text)
         wizard.backButton.PerformClick()
         Assert.IsType(Of LoginPage)(Page)
+        Login.domainCB.SelectedItem = "QA"
+        wizard.nextButton.PerformClick()
+        WaitUntil(Function() wizard.closeButton.Enabled)
+        Assert.Equal({"Platform"}, Context.defaultFields.Cast(Of QCTestField).Select(Function(f) f.Label))
     End Sub
 
     <Fact>

@@ -72,7 +72,7 @@ Public Class QuickLinkWizard
                                 "Enter default values for the required test fields in Quality Center.", _
                                 "Please wait while the Quality Center tests are created and linked to RIT test assets."}
     ''' <summary>
-    ''' These values index CAPTIONS, and switchPage also uses them as the literals 0 to 2.
+    ''' These values index CAPTIONS and select the page in switchPage.
     ''' </summary>
     Const LOGIN_PAGE As Integer = 0
     Const DEFAULTS_PAGE As Integer = 1
@@ -467,20 +467,20 @@ ErrorHandler:
     ''' <param name="nextPage">True if the user pressed the Next button to get to this page.</param>
     ''' <remarks></remarks>
     Private Sub switchPage(ByVal page As Integer, ByVal nextPage As Boolean)
-        ' This is set before the Select. The recursive calls in case 1 overwrite it with the page
-        ' actually shown.
+        ' This is set before the Select. The recursive calls for DEFAULTS_PAGE overwrite it with the
+        ' page actually shown.
         m_currentPage = page
         captionLbl.Text = CAPTIONS(page)
 
         Select Case page
-            Case 0
+            Case LOGIN_PAGE
                 m_loginPage.OnShow(nextPage)
                 switchControls(mainPanel, m_loginPage)
                 closeButton.Text = "Close"
                 nextButton.Enabled = Not nextPage
                 backButton.Enabled = False
                 closeButton.Enabled = True
-            Case 1
+            Case DEFAULTS_PAGE
                 ' OnShow is skipped when arriving via Back from the progress page.
                 If nextPage Then
                     m_defaultsPage.OnShow(nextPage)
@@ -503,7 +503,7 @@ ErrorHandler:
                     backButton.Enabled = True
                     closeButton.Enabled = True
                 End If
-            Case 2
+            Case PROGRESS_PAGE
                 ' The page goes into the panel before OnShow, which starts the test creation.
                 switchControls(mainPanel, m_progressPage)
                 nextButton.Enabled = False

@@ -36,7 +36,7 @@ Public Class QuickLinkWizard
     ''' The specified DLL was not found.
     ''' </summary>
     ''' <remarks></remarks>
-    Private Const ERROR_FILE_SUCCESS As Long = 32
+    Private Const ERROR_DLL_NOT_FOUND As Long = 32
 
     ''' <summary>
     ''' ResourceSelector.exe returns the following exit codes.
@@ -360,10 +360,10 @@ ErrorHandler:
         ' FindExecutable writes the found executable path into this 260-character buffer.
         Dim result As New System.Text.StringBuilder(260)
         Dim ptr As IntPtr = FindExecutable(fileName, path, result)
-        Dim lvar As Integer = ptr.ToInt32
+        Dim returnCode As Integer = ptr.ToInt32
         ' Results of 32 or less are treated as failures. Only values above 32 fall through and
         ' read the buffer.
-        Select Case lvar
+        Select Case returnCode
             Case ERROR_FILE_NOT_FOUND
                 Throw New ApplicationException("File not found")
             Case ERROR_PATH_NOT_FOUND
@@ -374,10 +374,10 @@ ErrorHandler:
                 Throw New ApplicationException("Out of memory")
             Case ERROR_FILE_NO_ASSOCIATION
                 Throw New ApplicationException("RIT is not associated with the extension .ghp.")
-            Case ERROR_FILE_SUCCESS
+            Case ERROR_DLL_NOT_FOUND
                 Throw New ApplicationException("DLL not found")
             Case Is < 32
-                Throw New ApplicationException(String.Format("Unknown error #{0}", lvar))
+                Throw New ApplicationException(String.Format("Unknown error #{0}", returnCode))
         End Select
         getExecutableFile = result.ToString
     End Function

@@ -42,8 +42,8 @@ Public Class LoginPage
    'Event handlers
    '--------------
    Private Sub authenticateButton_Click(sender As Object, e As EventArgs) Handles authenticateButton.Click
-      ' Any error jumps to L0, so the button and cursor are always restored.
-      On Error GoTo L0
+      ' Any error jumps to RestoreControls, so the button and cursor are always restored.
+      On Error GoTo RestoreControls
       authenticateButton.Enabled = False
       Cursor.Current = Cursors.WaitCursor
 
@@ -54,7 +54,7 @@ Public Class LoginPage
             enableControls(False)
          End If
       End If
-L0:
+RestoreControls:
       authenticateButton.Enabled = True
       Cursor.Current = Cursors.Default
    End Sub
@@ -64,7 +64,7 @@ L0:
    'Subroutines
    '-----------
    Private Function authenticate(qcHostName As String, qcPort As String, qcUser As String, qcPassword As String) As Boolean
-      On Error GoTo L1
+      On Error GoTo ErrorHandler
       Dim message As String = ""
 
       Dim serverURL As String = "http://" & qcHostName & ":" & qcPort
@@ -76,7 +76,7 @@ L0:
       ' The message is updated before each step so the error box names the step that failed.
       message = "Failed to create TDConnection"
       If m_ctxt.tdc Is Nothing Then m_ctxt.tdc = New TDAPIOLELib.TDConnection()
-      If m_ctxt.tdc Is Nothing Then GoTo L1
+      If m_ctxt.tdc Is Nothing Then GoTo ErrorHandler
 
       message = "Failed to connect to the specified Hostname/Port. " & serverURL
       m_ctxt.tdc.InitConnectionEx(serverURL)
@@ -84,21 +84,21 @@ L0:
       m_ctxt.tdc.Login(qcUser, qcPassword)
 
       'Save the most recent settings
-      On Error GoTo L0
-      ' A failure while saving settings jumps to L0 and still returns True; only connect or login
-      ' failures count. The password is never stored.
+      On Error GoTo Authenticated
+      ' A failure while saving settings jumps to Authenticated and still returns True; only connect
+      ' or login failures count. The password is never stored.
       My.Settings.hostname = qcHostName
       My.Settings.port = qcPort
       My.Settings.username = qcUser
       My.Settings.Save()
-L0:
+Authenticated:
 
       'Authenticated successfully
       Return True
 
 
 ' Clears both lists and disables Next, so no stale domain or project is left selectable.
-L1:
+ErrorHandler:
       enableControls(False)
       MsgBox(message & ControlChars.NewLine & Err.Number & " " & Err.Description, vbOKOnly, "Authentication error")
 
@@ -107,7 +107,7 @@ L1:
 
 
    Public Function connect() As Boolean
-      On Error GoTo L0
+      On Error GoTo ErrorHandler
       m_ctxt.tdc.Connect(CType(domainCB.SelectedItem, String), CType(projectCB.SelectedItem, String))
       progressBar.Visible = True
       progressLbl.Visible = True
@@ -115,14 +115,14 @@ L1:
       'Connected successfully
       Return True
 
-L0:
+ErrorHandler:
       MsgBox("Failed to connect to the specified Domain/Project." & ControlChars.NewLine & Err.Number & " " & Err.Description, vbOKOnly, "Connection error")
 
       Return False
    End Function
 
    Private Function populateDomains() As Boolean
-      On Error GoTo L0
+      On Error GoTo ErrorHandler
 
       Dim domains As New Collection
       domainCB.Items.Clear()
@@ -152,13 +152,13 @@ L0:
       populateProjects(CType(domainCB.Items(0), String))
 
       Return True
-L0:
+ErrorHandler:
       MsgBox(message & ControlChars.NewLine & Err.Number & " " & Err.Description, vbOKOnly, "Domain population error")
       Return False
    End Function
 
    Private Function populateProjects(domain As String) As Boolean
-      On Error GoTo L0
+      On Error GoTo ErrorHandler
 
       Dim message As String
       message = "Failed to load projects"
@@ -177,13 +177,13 @@ L0:
       End If
 
       Return True
-L0:
+ErrorHandler:
       MsgBox(message & ControlChars.NewLine & Err.Number & " " & Err.Description, vbOKOnly, "Project population error")
       Return False
    End Function
 
    Public Sub disconnect()
-      On Error GoTo L0
+      On Error GoTo ErrorHandler
       If Not m_ctxt.tdc Is Nothing Then
          With m_ctxt.tdc
             If .Connected Then
@@ -200,7 +200,7 @@ L0:
       End If
 
       Exit Sub
-L0:
+ErrorHandler:
       MsgBox("Failed while disconnecting from Quality Center." & ControlChars.NewLine & Err.Number & " " & Err.Description, vbOKOnly, "Disconnect error")
 
    End Sub

@@ -169,10 +169,10 @@ Public Class QCTestField
 
     Public Sub printMe()
         Dim tmp As String = "["
-        Dim foo As QCUser
+        Dim user As QCUser
         If aUsers IsNot Nothing AndAlso aType = QCFieldType.UserList Then
-            For Each foo In aUsers
-                tmp = tmp & foo.FullName & vbTab
+            For Each user In aUsers
+                tmp = tmp & user.FullName & vbTab
             Next
         End If
         tmp = tmp & "]"
@@ -184,8 +184,8 @@ Public Class QCTestField
     ''' </summary>
     Public Function containsUser(ByVal name As String) As Boolean
         If Not aUsers Is Nothing Then
-            For Each foo As QCUser In aUsers
-                If foo.UserName = name Then
+            For Each user As QCUser In aUsers
+                If user.UserName = name Then
                     containsUser = True
                     Exit Function
                 End If
@@ -200,8 +200,8 @@ Public Class QCTestField
     ''' </summary>
     Public Function containsValue(ByVal name As String) As Boolean
         If Not aValues Is Nothing Then
-            For Each foo As LookupListItem In aValues
-                If foo.Name = name Then
+            For Each item As LookupListItem In aValues
+                If item.Name = name Then
                     containsValue = True
                     Exit Function
                 End If

@@ -156,8 +156,8 @@ Public Class DefaultsPage
     ''' QCTestField. Returns False when none qualify.
     ''' </summary>
     Private Function createDefaultFieldObjects() As Boolean
-        Dim tdcFields As TestFactory = m_ctxt.tdc.TestFactory
-        For Each tdfield As TDField In tdcFields.Fields
+        Dim factory As TestFactory = m_ctxt.tdc.TestFactory
+        For Each tdfield As TDField In factory.Fields
             Dim info As FieldProperty = tdfield.Property
             If info.IsRequired And Not restrictedFields.Contains(tdfield.Name.ToUpper) Then
 
@@ -278,16 +278,16 @@ Public Class DefaultsPage
             m_userList = New List(Of QCUser)
             On Error GoTo errorHandler
             m_ctxt.tdc.Customization.Load()
-            Dim nom As String
+            Dim displayName As String
             For Each user As CustomizationUser In m_ctxt.tdc.Customization.Users.Users
                 If user.FullName Is Nothing Then
-                    nom = user.Name
+                    displayName = user.Name
                 ElseIf user.FullName.Trim = "" Then
-                    nom = user.Name
+                    displayName = user.Name
                 Else
-                    nom = user.FullName
+                    displayName = user.FullName
                 End If
-                m_userList.Add(New QCUser(user.Name, nom))
+                m_userList.Add(New QCUser(user.Name, displayName))
             Next
         End If
         Return m_userList
@@ -347,8 +347,7 @@ errorHandler:
                 If combo.Text.Trim().Contains("->") AndAlso field.Values IsNot Nothing Then
                     Dim idx As Integer = combo.SelectedIndex
                     If (idx > -1) And (idx < field.Values.Count) Then
-                        Dim subList As LookupListItem = field.Values(idx)
-                        field.Value = subList.Name
+                        field.Value = field.Values(idx).Name
                     End If
                 End If
                 If field.Verify And Not field.containsValue(field.Value) Then

@@ -306,8 +306,7 @@ ErrorHandler:
         ' This assumes ResourceSelector.exe sits beside the executable associated with .ghp. For
         ' example, C:\Apps\RIT\Runner.exe becomes C:\Apps\RIT\ResourceSelector.exe. With no
         ' backslash, inx is 0 and Left(…, -1) throws.
-        getResourceSelector = Strings.Left(resourceSelector, inx - 1) & "\ResourceSelector.exe"
-        Return getResourceSelector
+        Return Strings.Left(resourceSelector, inx - 1) & "\ResourceSelector.exe"
 
     End Function
 

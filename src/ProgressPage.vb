@@ -185,8 +185,8 @@ formatErr:
     ''' <remarks></remarks>
     Private Function parseFolder(ByVal node As XmlNode _
     , ByVal parentFolder As Folder) As Folder
-        Dim assetNodes As XmlNodeList
-        Dim assetNode As XmlNode
+        Dim nodes As XmlNodeList
+        Dim childNode As XmlNode
         Dim fullName As String
         Dim folder As Folder
         Dim childFolder As Folder
@@ -219,17 +219,17 @@ formatErr:
         'End: Ensure root level object is invisible
 
         'Start: Parse Assets
-        assetNodes = node.SelectNodes("Asset")
+        nodes = node.SelectNodes("Asset")
         ' Assets are read before subfolders, and createFolder creates them in the same order.
-        For Each assetNode In assetNodes
-            parseAsset(assetNode, folder)
+        For Each childNode In nodes
+            parseAsset(childNode, folder)
         Next
         'End: Parse Assets
 
         'Start: Parse Folders
-        assetNodes = node.SelectNodes("Folder")
-        For Each assetNode In assetNodes
-            childFolder = parseFolder(assetNode, folder)
+        nodes = node.SelectNodes("Folder")
+        For Each childNode In nodes
+            childFolder = parseFolder(childNode, folder)
             If childFolder IsNot Nothing Then
                 folder.Children.Add(childFolder)
             End If

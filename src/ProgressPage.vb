@@ -722,9 +722,9 @@ getVersionControlTestErr:
 
         'Copy test assets from temp directory to the Quality Center repository
         If asset.ImageFile.Trim.Length <> 0 _
-        Then FileIO.FileSystem.CopyFile(asset.ImageFile, folder & "\" & Me.IMAGE_FILENAME, True)
+        Then FileIO.FileSystem.CopyFile(asset.ImageFile, folder & "\" & IMAGE_FILENAME, True)
         If asset.HtmlFile.Trim.Length <> 0 _
-        Then FileIO.FileSystem.CopyFile(asset.HtmlFile, folder & "\" & Me.HTML_FILENAME, True)
+        Then FileIO.FileSystem.CopyFile(asset.HtmlFile, folder & "\" & HTML_FILENAME, True)
 
         'If any environments were passed back then write the data to the output file
         If m_environmentData.Length > 0 Then
@@ -741,7 +741,7 @@ getVersionControlTestErr:
         content.AppendLine(m_projectPath)
         content.AppendLine(deriveAssetPath(asset))
         content.Append(asset.Id)
-        Using sw As New StreamWriter(folder & "\" & Me.PROPS_FILENAME)
+        Using sw As New StreamWriter(folder & "\" & PROPS_FILENAME)
             sw.Write(content.ToString)
         End Using
 
